@@ -2701,7 +2701,8 @@ Retry:      Randomize()
         RaiseEvent pageDoubleClick(sender, e)
     End Sub
 
-    Private Sub PictureBox1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PictureBox1_MouseDown1(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        m_PanStartPoint = New Point(e.X, e.Y)
         RaiseEvent pageMouseDown(sender, e)
     End Sub
 

@@ -1,0 +1,68 @@
+' Makes the fixture PDFs at run time, and hosts the control on a form as a program would.
+Imports iTextSharp.text
+Imports iTextSharp.text.pdf
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Module Fixtures
+    Public ReadOnly Folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "GardeVel.Tests." & Process.GetCurrentProcess().Id)).FullName
+
+    Public Function NewPath(ByVal extension As String) As String
+        Return Path.Combine(Folder, Guid.NewGuid().ToString("N") & "." & extension)
+    End Function
+
+    ' The text that page n of a fixture carries.
+    Public Function PageText(ByVal page As Integer) As String
+        Return "Fixture page " & ChrW(64 + page) & " text"
+    End Function
+
+    ' A Letter-size document of count pages, each with its own text, with metadata, and
+    ' protected by userPassword where one is given.
+    Public Function MakePdf(ByVal count As Integer, Optional ByVal userPassword As String = Nothing, Optional ByVal build As Action(Of PdfWriter, Document) = Nothing) As String
+        Dim file As String = NewPath("pdf")
+        Dim document As New Document(PageSize.LETTER)
+        Dim writer As PdfWriter = PdfWriter.GetInstance(document, New FileStream(file, FileMode.Create))
+        If userPassword IsNot Nothing Then writer.SetEncryption(System.Text.Encoding.UTF8.GetBytes(userPassword), System.Text.Encoding.UTF8.GetBytes("owner"), PdfWriter.AllowPrinting, PdfWriter.STRENGTH128BITS)
+        document.AddAuthor("Ada Author")
+        document.AddTitle("Fixture Title")
+        document.AddSubject("Fixture Subject")
+        document.AddKeywords("alpha, beta")
+        document.AddCreator("GardeVel tests")
+        document.Open()
+        For page As Integer = 1 To count
+            If page > 1 Then document.NewPage()
+            document.Add(New Paragraph(PageText(page), FontFactory.GetFont(FontFactory.HELVETICA, 24)))
+            If build IsNot Nothing Then build(writer, document)
+        Next
+        document.Close()
+        Return file
+    End Function
+
+    ' A pdfview docked on a shown form, as a host program places it.
+    Public Function Host() As pdfview
+        Dim form As New Form With {.Width = 400, .Height = 300}
+        Dim view As New pdfview With {.Dock = DockStyle.Fill}
+        form.Controls.Add(view)
+        form.Show()
+        Application.DoEvents()
+        Return view
+    End Function
+
+    Public Sub Close(ByVal view As pdfview)
+        view.UnloadPDF()
+        view.FindForm().Dispose()
+    End Sub
+
+    ' The picture box that shows the page: the only control in the control's panel.
+    Public Function Picture(ByVal view As pdfview) As PictureBox
+        Return view.Controls(0).Controls(0)
+    End Function
+
+    ' A fingerprint of the shown image, to tell one rendered page from another.
+    Public Function Fingerprint(ByVal image As System.Drawing.Image) As String
+        Using data As New MemoryStream
+            image.Save(data, System.Drawing.Imaging.ImageFormat.Bmp)
+            Return Convert.ToBase64String(System.Security.Cryptography.SHA1.Create().ComputeHash(data.ToArray()))
+        End Using
+    End Function
+End Module
