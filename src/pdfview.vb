@@ -2463,7 +2463,7 @@ Public Class pdfview
                 binwrite.Close()
                 binread.Close()
 
-                Return False
+                Return True
             Else
                 'if save to itself
                 If StrComp(f_activePDF, outFile, vbTextCompare) = 0 Then Return False
