@@ -38,6 +38,18 @@ Public Module Fixtures
         Return file
     End Function
 
+    ' A one-page document with the empty AcroForm text fields name, city and zip.
+    Public Function MakeForm() As String
+        Return MakePdf(1, build:=Sub(writer, document)
+                                     Dim top As Integer = 600
+                                     For Each name As String In {"name", "city", "zip"}
+                                         Dim field As New TextField(writer, New Rectangle(72, top, 300, top + 24), name)
+                                         writer.AddAnnotation(field.GetTextField())
+                                         top -= 40
+                                     Next
+                                 End Sub)
+    End Function
+
     ' A pdfview docked on a shown form, as a host program places it.
     Public Function Host() As pdfview
         Dim form As New Form With {.Width = 400, .Height = 300}
