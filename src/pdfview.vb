@@ -2547,7 +2547,11 @@ Public Class pdfview
                     upperParID = tvItem.Id
                 ElseIf bookmarks(i).Level < currentLevel Then
                     currentLevel = bookmarks(i).Level
-                    upperParID = currentLevel
+                    ' Back up to the nearest earlier bookmark one level up, or to the root.
+                    upperParID = 1
+                    For j As Int32 = i - 1 To 0 Step -1
+                        If bookmarks(j).Level < currentLevel Then upperParID = j + 2 : Exit For
+                    Next
                 End If
 
                 tvItem = New TreeViewItem

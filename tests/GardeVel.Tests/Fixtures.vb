@@ -50,6 +50,18 @@ Public Module Fixtures
                                  End Sub)
     End Function
 
+    ' Three pages with the outline A (page 1), B (2), B.1 (2), B.1.a (3), B.2 (3).
+    Public Function MakeOutlined() As String
+        Dim open As New Dictionary(Of String, PdfOutline)
+        Return MakePdf(3, build:=Sub(writer, document)
+                                     Dim root As PdfOutline = writer.DirectContent.RootOutline
+                                     For Each title As String In {"A", "B", "B.1", "B.1.a", "B.2"}.Skip({0, 1, 3}(writer.PageNumber - 1)).Take({1, 2, 2}(writer.PageNumber - 1))
+                                         Dim parent As PdfOutline = If(title.Contains("."), open(title.Substring(0, title.LastIndexOf("."c))), root)
+                                         open(title) = New PdfOutline(parent, New PdfDestination(PdfDestination.FIT), title)
+                                     Next
+                                 End Sub)
+    End Function
+
     ' A pdfview docked on a shown form, as a host program places it.
     Public Function Host() As pdfview
         Dim form As New Form With {.Width = 400, .Height = 300}
