@@ -2,7 +2,8 @@
 ' code, not the paid library): an image or a line of text drawn with iTextSharp on the pages
 ' listed in Pages (1-based; every page where unset), from SetOrigin in points from the page's
 ' lower left, turned by Rotation degrees about that point, at Opacity (0..1), over the page's
-' content or, with IsBackground, under it. An image is drawn at 72 pixels to the inch.
+' content or, with IsBackground, under it. An image is drawn at 72 pixels to the inch. The font
+' is one of the 14 standard PDF fonts (Helvetica, Times-Roman, Courier, …) or a font file's path.
 Imports iTextSharp.text.pdf
 
 Public Enum EncodingType
@@ -19,14 +20,7 @@ Public Class FormattedText
         Me.Text = text
         Me.Color = color
         Size = fontSize
-        Try
-            Font = BaseFont.CreateFont(fontName, BaseFont.WINANSI, embedded)
-        Catch ex As iTextSharp.text.DocumentException
-            ' Not one of the fonts every PDF reader has: look for it among the machine's fonts.
-            iTextSharp.text.FontFactory.RegisterDirectories()
-            Font = iTextSharp.text.FontFactory.GetFont(fontName, BaseFont.WINANSI, embedded, fontSize).BaseFont
-            If Font Is Nothing Then Throw New ArgumentException("No font named " & fontName & " was found.", "fontName")
-        End Try
+        Font = BaseFont.CreateFont(fontName, BaseFont.WINANSI, embedded)
     End Sub
 End Class
 
