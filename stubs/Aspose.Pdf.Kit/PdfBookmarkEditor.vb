@@ -4,15 +4,7 @@
 Imports iTextSharp.text.pdf
 
 Public Class PdfBookmarkEditor
-    Private f_document As Object
-
-    Public Sub BindPdf(ByVal inputFile As String)
-        f_document = inputFile
-    End Sub
-
-    Public Sub BindPdf(ByVal inputStream As Stream)
-        f_document = inputStream
-    End Sub
+    Inherits BoundDocument
 
     Public Function ExtractBookmarks() As Bookmarks
         Dim result As New Bookmarks

@@ -5,7 +5,7 @@
 Imports BitMiracle.LibTiff.Classic
 
 Public Class PdfConverter
-    Private f_document As Object
+    Inherits BoundDocument
     Private f_data As Byte()
     Private f_next As Integer
     Private f_last As Integer
@@ -14,14 +14,6 @@ Public Class PdfConverter
     Public Property Resolution As Integer = 150
     Public Property StartPage As Integer
     Public Property EndPage As Integer
-
-    Public Sub BindPdf(ByVal inputFile As String)
-        f_document = inputFile
-    End Sub
-
-    Public Sub BindPdf(ByVal inputStream As Stream)
-        f_document = inputStream
-    End Sub
 
     Public Sub DoConvert()
         f_data = Source.Read(f_document)

@@ -3,21 +3,13 @@
 ' or whole as UTF-8 text. ExtractTextMode 0 keeps the lines as they stand on the page; 1 gives
 ' the raw run of text, with every stretch of white space folded into one space.
 Public Class PdfExtractor
-    Private f_document As Object
+    Inherits BoundDocument
     Private ReadOnly f_pages As New Queue(Of String)
     Private f_all As String = ""
 
     Public Property StartPage As Integer
     Public Property EndPage As Integer
     Public Property ExtractTextMode As Integer
-
-    Public Sub BindPdf(ByVal inputFile As String)
-        f_document = inputFile
-    End Sub
-
-    Public Sub BindPdf(ByVal inputStream As Stream)
-        f_document = inputStream
-    End Sub
 
     Public Sub ExtractText()
         f_pages.Clear()

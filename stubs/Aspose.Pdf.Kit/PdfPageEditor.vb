@@ -1,15 +1,7 @@
 ' Stand-in for Aspose.Pdf.Kit's PdfPageEditor (our own code, not the paid library): counts the
 ' pages of a bound document with iTextSharp.
 Public Class PdfPageEditor
-    Private f_document As Object
-
-    Public Sub BindPdf(ByVal inputFile As String)
-        f_document = inputFile
-    End Sub
-
-    Public Sub BindPdf(ByVal inputStream As Stream)
-        f_document = inputStream
-    End Sub
+    Inherits BoundDocument
 
     ' Throws where the document needs a password or is no PDF.
     Public Function GetPages() As Integer
