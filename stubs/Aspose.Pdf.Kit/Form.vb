@@ -67,7 +67,7 @@ Public Class Form
 
     ' True when the field exists and took the value.
     Public Function FillField(ByVal fieldName As String, ByVal fieldValue As String) As Boolean
-        Return Fields.Fields.ContainsKey(fieldName) AndAlso Fields.SetField(fieldName, fieldValue)
+        Return Fields.SetField(fieldName, fieldValue)
     End Function
 
     Public Sub FlattenField(ByVal fieldName As String)
