@@ -62,6 +62,14 @@ Public Module Fixtures
                                  End Sub)
     End Function
 
+    ' The text of page of pdf, as the control saves it.
+    Public Function TextOf(ByVal view As pdfview, ByVal pdf As String, ByVal page As Integer) As String
+        Assert.True(view.OpenPDF(pdf))
+        Dim text As String = NewPath("txt")
+        Assert.True(view.SavePageAsText(text, page))
+        Return File.ReadAllText(text)
+    End Function
+
     ' A pdfview docked on a shown form, as a host program places it.
     Public Function Host() As pdfview
         Dim form As New Form With {.Width = 400, .Height = 300}

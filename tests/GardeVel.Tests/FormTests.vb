@@ -77,12 +77,9 @@ Public Class FormTests
         Assert.True(view.FillFormField("city", "Leeds"))
         Assert.True(view.SaveForm(True))
         Assert.Equal({"city", "zip"}, Values(view, one).Keys.OrderBy(Function(k) k))
-        Dim text As String = NewPath("txt")
-        Assert.True(view.SavePageAsText(text, 1))
-        Assert.Contains("Ada", File.ReadAllText(text))
+        Assert.Contains("Ada", TextOf(view, one, 1))
         Assert.Empty(Values(view, all))
-        Assert.True(view.SavePageAsText(text, 1))
-        Assert.Contains("Leeds", File.ReadAllText(text))
+        Assert.Contains("Leeds", TextOf(view, all, 1))
         Close(view)
     End Sub
 

@@ -75,11 +75,8 @@ Public Class SaveTests
         Assert.True(view.ExtractPages(2, 3, part))
         Dim copy As New MemoryStream
         Assert.True(view.ExtractPages(3, 0, copy))
-        Assert.True(view.OpenPDF(part))
+        Assert.Contains(PageText(2), TextOf(view, part, 1))
         Assert.Equal(2, view.Pages)
-        Dim text As String = NewPath("txt")
-        Assert.True(view.SavePageAsText(text, 1))
-        Assert.Contains(PageText(2), File.ReadAllText(text))
         copy.Position = 0
         Assert.True(view.OpenPDF(copy))
         Assert.Equal(1, view.Pages)

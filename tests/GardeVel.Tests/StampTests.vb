@@ -23,13 +23,6 @@ Public Class StampTests
         End Using
     End Function
 
-    Private Shared Function TextOf(ByVal view As pdfview, ByVal pdf As String, ByVal page As Integer) As String
-        Assert.True(view.OpenPDF(pdf))
-        Dim text As String = NewPath("txt")
-        Assert.True(view.SavePageAsText(text, page))
-        Return File.ReadAllText(text)
-    End Function
-
     <Fact>
     Public Sub StampsTextOnTheListedPagesOnly()
         Dim source As String = MakePdf(3)
