@@ -2445,9 +2445,13 @@ Public Class pdfview
 
         ' For a file document this copies the original file named by f_activePDF, not the
         ' decrypted temp copy. A password on the original therefore stays on the copy. Copying
-        ' onto itself, compared case-insensitively, returns False. An existing outFile is
-        ' deleted before either branch writes.
+        ' onto itself, compared case-insensitively, returns False before anything is deleted.
+        ' Otherwise an existing outFile is deleted before either branch writes. A stream
+        ' document's stream is left open.
         Try
+            'if save to itself
+            If Not f_stream AndAlso StrComp(f_activePDF, outFile, vbTextCompare) = 0 Then Return False
+
             'delete old file if exist
             If File.Exists(outFile) Then File.Delete(outFile)
 
@@ -2461,13 +2465,9 @@ Public Class pdfview
 
                 binwrite.Flush()
                 binwrite.Close()
-                binread.Close()
 
                 Return True
             Else
-                'if save to itself
-                If StrComp(f_activePDF, outFile, vbTextCompare) = 0 Then Return False
-
                 'copy file mode
                 File.Copy(f_activePDF, outFile, True)
 
