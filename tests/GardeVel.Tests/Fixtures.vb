@@ -65,6 +65,11 @@ Public Module Fixtures
     ' The text of page of pdf, as the control saves it.
     Public Function TextOf(ByVal view As pdfview, ByVal pdf As String, ByVal page As Integer) As String
         Assert.True(view.OpenPDF(pdf))
+        Return TextOf(view, page)
+    End Function
+
+    ' The text of page of the open document, as the control saves it.
+    Public Function TextOf(ByVal view As pdfview, ByVal page As Integer) As String
         Dim text As String = NewPath("txt")
         Assert.True(view.SavePageAsText(text, page))
         Return File.ReadAllText(text)

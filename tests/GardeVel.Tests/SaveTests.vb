@@ -122,9 +122,7 @@ Public Class SaveTests
         ' The stream document still turns pages and saves text after the copy.
         view.NextPage()
         Assert.NotEqual(firstPage, Fingerprint(Picture(view).Image))
-        Dim text As String = NewPath("txt")
-        Assert.True(view.SavePageAsText(text, 2))
-        Assert.Contains(PageText(2), File.ReadAllText(text))
+        Assert.Contains(PageText(2), TextOf(view, 2))
         Close(view)
     End Sub
 
