@@ -1119,7 +1119,7 @@ Public Class pdfview
                     Directory.CreateDirectory(Value)
                     f_tempPath = Value
                 Catch ex As Exception
-                    f_tempPath = ex.Message
+                    ' A folder that cannot be made leaves the previous path in use.
                 End Try
             End If
         End Set

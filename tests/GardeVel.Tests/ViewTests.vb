@@ -24,6 +24,10 @@ Public Class ViewTests
     <Fact>
     Public Sub UnloadingDropsTheDocumentAndItsTempCopy()
         Dim view As pdfview = Host()
+        ' A folder that cannot be made, under a file, leaves the temp path as it was.
+        Dim temp As String = view.TempPath
+        view.TempPath = Path.Combine(MakePdf(1), "sub") & Path.DirectorySeparatorChar
+        Assert.Equal(temp, view.TempPath)
         Dim before As Integer = Directory.GetFiles(Path.GetDirectoryName(view.TempPath & "x")).Length
         Assert.True(view.OpenPDF(MakePdf(1)))
         view.UnloadPDF()
