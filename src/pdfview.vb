@@ -2447,7 +2447,7 @@ Public Class pdfview
         ' decrypted temp copy. A password on the original therefore stays on the copy. Copying
         ' onto itself, compared case-insensitively, returns False before anything is deleted.
         ' Otherwise an existing outFile is deleted before either branch writes. A stream
-        ' document's stream is left open.
+        ' document's stream is copied from its start and left open.
         Try
             'if save to itself
             If Not f_stream AndAlso StrComp(f_activePDF, outFile, vbTextCompare) = 0 Then Return False
@@ -2459,6 +2459,7 @@ Public Class pdfview
             If f_stream Then
                 Dim fsWrite As Stream = File.Create(outFile)
 
+                f_currentPDF.Position = 0
                 Dim binread As New BinaryReader(f_currentPDF)
                 Dim binwrite As New BinaryWriter(fsWrite)
                 binwrite.Write(binread.ReadBytes(f_currentPDF.Length))

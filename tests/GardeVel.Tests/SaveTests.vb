@@ -115,7 +115,10 @@ Public Class SaveTests
         Assert.Equal(bytes, File.ReadAllBytes(original))
         Assert.True(view.SaveCopy(copy))
         Assert.Equal(bytes, File.ReadAllBytes(copy))
-        Assert.True(view.OpenPDF(New MemoryStream(bytes)))
+        ' A stream handed over just after it was written, still at its end.
+        Dim data As New MemoryStream
+        data.Write(bytes, 0, bytes.Length)
+        Assert.True(view.OpenPDF(data))
         Dim firstPage As String = Fingerprint(Picture(view).Image)
         Assert.True(view.SaveCopy(copy))
         Assert.Equal(bytes, File.ReadAllBytes(copy))
