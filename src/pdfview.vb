@@ -2508,14 +2508,15 @@ Public Class pdfview
     Public Function ExportBookmarksToTreeView(ByVal tv As System.Windows.Forms.TreeView, ByVal expandBookmarks As Boolean) As Boolean
         Try
             Dim tvList As ArrayList = New ArrayList
+            tv.Nodes.Clear()
             Dim bookmarkEditor As Aspose.Pdf.Kit.PdfBookmarkEditor = New Aspose.Pdf.Kit.PdfBookmarkEditor
             ' Reads from f_currentPDF. For a file document that is the decrypted temp copy,
             ' and for a stream document it is the caller's stream.
             bookmarkEditor.BindPdf(f_currentPDF)
             Dim bookmarks As Aspose.Pdf.Kit.Bookmarks = bookmarkEditor.ExtractBookmarks()
 
-            ' A document without bookmarks leaves here before tv.Nodes.Clear runs, so any
-            ' nodes already in tv stay in place.
+            ' The tree was cleared above, so a document without bookmarks, or a failure to
+            ' read them, leaves it empty and returns False.
             If bookmarks.Count < 1 Then Return False
 
             Dim i As Int32
@@ -2568,8 +2569,6 @@ Public Class pdfview
 
                 tvList.Add(tvItem)
             Next
-
-            tv.Nodes.Clear()
 
             'Call the Populate 
             Call PopulateTreeView(0, Nothing, tvList, tv)

@@ -32,6 +32,14 @@ Public Class BookmarkTests
         Dim shape As Func(Of TreeNode, String) = Nothing
         shape = Function(node) node.Text & "@" & CStr(node.Tag) & If(node.Nodes.Count = 0, "", "(" & String.Join(",", node.Nodes.Cast(Of TreeNode)().Select(shape)) & ")")
         Assert.Equal("Bookmarks@1(A@1,B@2(B.1@2(B.1.a@3),B.2@3))", shape(root))
+        ' Neither a document without bookmarks nor no document at all leaves the last tree shown.
+        Assert.True(view.OpenPDF(MakePdf(1)))
+        Assert.False(view.ExportBookmarksToTreeView(tree, False))
+        Assert.Equal(0, tree.Nodes.Count)
+        Assert.True(view.OpenPDF(MakeOutlined()))
+        Assert.True(view.ExportBookmarksToTreeView(tree, False))
+        view.UnloadPDF()
+        Assert.False(view.ExportBookmarksToTreeView(tree, False))
         Close(view)
     End Sub
 
