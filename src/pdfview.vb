@@ -1841,7 +1841,6 @@ Public Class pdfview
         If Not f_loaded Then Return False
 
         Try
-            Dim fs As FileStream
             Dim form As Aspose.Pdf.Kit.Form
             'create form
             If f_stream Then
@@ -1852,11 +1851,11 @@ Public Class pdfview
 
             ' The source file is opened with FileMode.Open, so it must exist. The merged form
             ' is written to outFile by Save, and f_currentPDF is left as it was.
-            fs = New FileStream(fdfFile, FileMode.Open)
-            'import fields from fdf file
-            form.ImportFdf(fs)
-            form.Save()
-            fs.Close()
+            Using fs As New FileStream(fdfFile, FileMode.Open)
+                'import fields from fdf file
+                form.ImportFdf(fs)
+                form.Save()
+            End Using
 
             Return True
         Catch
@@ -1893,7 +1892,6 @@ Public Class pdfview
         If Not f_loaded Then Return False
 
         Try
-            Dim fs As FileStream
             Dim form As Aspose.Pdf.Kit.Form
             'create form
             If f_stream Then
@@ -1902,11 +1900,11 @@ Public Class pdfview
                 form = New Aspose.Pdf.Kit.Form(CStr(f_currentPDF), outFile)
             End If
 
-            fs = New FileStream(fdfFile, FileMode.Open)
-            'import fields from fdf file
-            form.ImportFdf(fs)
-            form.Save()
-            fs.Close()
+            Using fs As New FileStream(fdfFile, FileMode.Open)
+                'import fields from fdf file
+                form.ImportFdf(fs)
+                form.Save()
+            End Using
 
             Return True
         Catch
@@ -1945,7 +1943,6 @@ Public Class pdfview
         If Not f_loaded Then Return False
 
         Try
-            Dim fs As FileStream
             Dim form As Aspose.Pdf.Kit.Form
             'create form
             If f_stream Then
@@ -1954,11 +1951,11 @@ Public Class pdfview
                 form = New Aspose.Pdf.Kit.Form(CStr(f_currentPDF), outFile)
             End If
 
-            fs = New FileStream(xmlFile, FileMode.Open)
-            'import fields from xml file
-            form.ImportXml(fs)
-            form.Save()
-            fs.Close()
+            Using fs As New FileStream(xmlFile, FileMode.Open)
+                'import fields from xml file
+                form.ImportXml(fs)
+                form.Save()
+            End Using
 
             Return True
         Catch
@@ -1993,7 +1990,6 @@ Public Class pdfview
         If Not f_loaded Then Return False
 
         Try
-            Dim fs As FileStream
             Dim form As Aspose.Pdf.Kit.Form
             'create form
             If f_stream Then
@@ -2002,11 +1998,11 @@ Public Class pdfview
                 form = New Aspose.Pdf.Kit.Form(CStr(f_currentPDF), outFile)
             End If
 
-            fs = New FileStream(xmlFile, FileMode.Open)
-            'import fields from xml file
-            form.ImportXml(fs)
-            form.Save()
-            fs.Close()
+            Using fs As New FileStream(xmlFile, FileMode.Open)
+                'import fields from xml file
+                form.ImportXml(fs)
+                form.Save()
+            End Using
 
             Return True
         Catch
@@ -2045,7 +2041,6 @@ Public Class pdfview
         If Not f_loaded Then Return False
 
         Try
-            Dim fs As FileStream
             Dim form As Aspose.Pdf.Kit.Form
             'create form
             If f_stream Then
@@ -2054,11 +2049,11 @@ Public Class pdfview
                 form = New Aspose.Pdf.Kit.Form(CStr(f_currentPDF), outFile)
             End If
 
-            fs = New FileStream(xfdfFile, FileMode.Open)
-            'import fields from xfdf file
-            form.ImportXfdf(fs)
-            form.Save()
-            fs.Close()
+            Using fs As New FileStream(xfdfFile, FileMode.Open)
+                'import fields from xfdf file
+                form.ImportXfdf(fs)
+                form.Save()
+            End Using
 
             Return True
         Catch
@@ -2093,7 +2088,6 @@ Public Class pdfview
         If Not f_loaded Then Return False
 
         Try
-            Dim fs As FileStream
             Dim form As Aspose.Pdf.Kit.Form
             'create form
             If f_stream Then
@@ -2102,11 +2096,11 @@ Public Class pdfview
                 form = New Aspose.Pdf.Kit.Form(CStr(f_currentPDF), outFile)
             End If
 
-            fs = New FileStream(xfdfFile, FileMode.Open)
-            'import fields from xfdf file
-            form.ImportXfdf(fs)
-            form.Save()
-            fs.Close()
+            Using fs As New FileStream(xfdfFile, FileMode.Open)
+                'import fields from xfdf file
+                form.ImportXfdf(fs)
+                form.Save()
+            End Using
 
             Return True
         Catch
@@ -2145,7 +2139,6 @@ Public Class pdfview
         If Not f_loaded Then Return False
 
         Try
-            Dim fs As FileStream
             Dim form As Aspose.Pdf.Kit.Form
             'create form
             If f_stream Then
@@ -2155,10 +2148,10 @@ Public Class pdfview
             End If
 
             ' FileMode.Create overwrites an existing file at outFile.
-            fs = New FileStream(outFile, FileMode.Create)
-            'export fields to fdf file
-            form.ExportFdf(fs)
-            fs.Close()
+            Using fs As New FileStream(outFile, FileMode.Create)
+                'export fields to fdf file
+                form.ExportFdf(fs)
+            End Using
 
             Return True
         Catch
@@ -2197,7 +2190,6 @@ Public Class pdfview
         If Not f_loaded Then Return False
 
         Try
-            Dim fs As FileStream
             Dim form As Aspose.Pdf.Kit.Form
             'create form
             If f_stream Then
@@ -2206,10 +2198,10 @@ Public Class pdfview
                 form = New Aspose.Pdf.Kit.Form(CStr(f_currentPDF))
             End If
 
-            fs = New FileStream(outFile, FileMode.Create)
-            'export fields to xml file
-            form.ExportXml(fs)
-            fs.Close()
+            Using fs As New FileStream(outFile, FileMode.Create)
+                'export fields to xml file
+                form.ExportXml(fs)
+            End Using
 
             Return True
         Catch
@@ -2247,7 +2239,6 @@ Public Class pdfview
         If Not f_loaded Then Return False
 
         Try
-            Dim fs As FileStream
             Dim form As Aspose.Pdf.Kit.Form
             'create form
             If f_stream Then
@@ -2256,10 +2247,10 @@ Public Class pdfview
                 form = New Aspose.Pdf.Kit.Form(CStr(f_currentPDF))
             End If
 
-            fs = New FileStream(outFile, FileMode.Create)
-            'export fields to xfdf file
-            form.ExportXfdf(fs)
-            fs.Close()
+            Using fs As New FileStream(outFile, FileMode.Create)
+                'export fields to xfdf file
+                form.ExportXfdf(fs)
+            End Using
 
             Return True
         Catch
