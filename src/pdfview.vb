@@ -1476,8 +1476,8 @@ Public Class pdfview
             resolution = 150
         End If
 
+        Dim viewer As Aspose.Pdf.Kit.PdfViewer = Nothing
         Try
-            Dim viewer As Aspose.Pdf.Kit.PdfViewer
             viewer = New Aspose.Pdf.Kit.PdfViewer
 
             viewer.Resolution = resolution
@@ -1508,10 +1508,11 @@ Public Class pdfview
                 End If
             End If
 
-            viewer.ClosePdfFile()
             Return True
         Catch
             Return False
+        Finally
+            If viewer IsNot Nothing Then viewer.ClosePdfFile()
         End Try
     End Function
 
@@ -1527,8 +1528,9 @@ Public Class pdfview
             resolution = 150
         End If
 
+        Dim viewer As Aspose.Pdf.Kit.PdfViewer = Nothing
         Try
-            Dim viewer As Aspose.Pdf.Kit.PdfViewer = New Aspose.Pdf.Kit.PdfViewer
+            viewer = New Aspose.Pdf.Kit.PdfViewer
 
             viewer.Resolution = resolution
             viewer.AutoResize = True
@@ -1549,10 +1551,11 @@ Public Class pdfview
             'print pdf
             viewer.PrintDocumentWithSettings(ps)
 
-            viewer.ClosePdfFile()
             Return True
         Catch
             Return False
+        Finally
+            If viewer IsNot Nothing Then viewer.ClosePdfFile()
         End Try
     End Function
 
