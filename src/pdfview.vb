@@ -2397,7 +2397,9 @@ Public Class pdfview
         Dim image As Bitmap = New Bitmap(PictureBox1.Image)
         image.RotateFlip(rotateFlipType)
 
+        Dim shown As Image = PictureBox1.Image
         PictureBox1.Image = image
+        shown.Dispose()
     End Sub
 
     'save form to file
