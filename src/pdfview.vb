@@ -954,9 +954,7 @@ Public Class pdfview
     '
     Public Property PagePosition() As Point
         Get
-            Dim p As Point
-            p = New Point(Panel1.AutoScrollPosition.X, Panel1.AutoScrollPosition.Y)
-            Return p
+            Return Panel1.AutoScrollPosition
         End Get
         Set(ByVal Value As Point)
             'if pdf file is  not loaded
@@ -1118,7 +1116,7 @@ Public Class pdfview
                 Try
                     Directory.CreateDirectory(Value)
                     f_tempPath = Value
-                Catch ex As Exception
+                Catch
                     ' A folder that cannot be made leaves the previous path in use.
                 End Try
             End If
@@ -1133,11 +1131,10 @@ Public Class pdfview
         If Not File.Exists(pdf) Then Return False
 
         Dim f As Aspose.Pdf.Kit.PdfPageEditor = New Aspose.Pdf.Kit.PdfPageEditor
-        Dim totpage As Int32
         Try
             f.BindPdf(pdf)
             'get page quantity 
-            totpage = f.GetPages()
+            f.GetPages()
             Return False
         Catch ex As Exception
             ' Any bind or page-count failure except a file-in-use message counts as password
@@ -1159,11 +1156,10 @@ Public Class pdfview
         If pdf Is Nothing Then Return False
 
         Dim f As Aspose.Pdf.Kit.PdfPageEditor = New Aspose.Pdf.Kit.PdfPageEditor
-        Dim totpage As Int32
         Try
             f.BindPdf(pdf)
             'get page quantity 
-            totpage = f.GetPages()
+            f.GetPages()
             Return False
         Catch ex As Exception
             If ex.Message.StartsWith("The process cannot access the file") Then
@@ -1444,20 +1440,15 @@ Public Class pdfview
     Public Overloads Function PrintWithAPI(ByVal file As String) As Boolean
         On Error Resume Next
         Dim lReturnValue As Int32
-        Dim blnReturnValue As Boolean
 
         ' The "print" verb hands the file to whatever application the system associates with
         ' it. Return values of 32 or below are Win32 error codes. If the call itself fails, On
         ' Error Resume Next leaves the result at 0, which reports False. For a loaded document
         ' this prints the decrypted temp copy.
-        lReturnValue = ShellExecute(0&, "print", file, Nothing, Nothing, 1)
-        If lReturnValue <= 32 Then
-            blnReturnValue = False
-            Return blnReturnValue
-        End If
+        lReturnValue = ShellExecute(0, "print", file, Nothing, Nothing, 1)
+        If lReturnValue <= 32 Then Return False
 
-        blnReturnValue = True
-        Return blnReturnValue
+        Return True
     End Function
 
     '-------------------------------------------------------------
