@@ -317,7 +317,7 @@ Public Class pdfview
         ' here returns False with nothing loaded and the panel hidden. The earlier document's
         ' decrypted temp copy is already gone.
         Try
-            Dim f As Aspose.Pdf.Kit.PdfPageEditor
+            Dim pageEditor As Aspose.Pdf.Kit.PdfPageEditor
 
             'check pdf file if it is enable with password
             If password.Length > 0 Then
@@ -326,11 +326,11 @@ Public Class pdfview
                 f_pages = GetTotalPages(pdf)
             Else
                 'open file
-                f = New Aspose.Pdf.Kit.PdfPageEditor
-                f.BindPdf(pdf)
+                pageEditor = New Aspose.Pdf.Kit.PdfPageEditor
+                pageEditor.BindPdf(pdf)
                 'get page quantity 
-                f_pages = f.GetPages()
-                f = Nothing
+                f_pages = pageEditor.GetPages()
+                pageEditor = Nothing
             End If
 
             'out of page index
@@ -524,15 +524,15 @@ Public Class pdfview
 
         Try
             'open file
-            Dim f As Aspose.Pdf.Kit.PdfPageEditor = New Aspose.Pdf.Kit.PdfPageEditor
-            f.BindPdf(pdf)
+            Dim pageEditor As Aspose.Pdf.Kit.PdfPageEditor = New Aspose.Pdf.Kit.PdfPageEditor
+            pageEditor.BindPdf(pdf)
             'get page quantity 
-            f_pages = f.GetPages()
+            f_pages = pageEditor.GetPages()
 
             'out of page index
             If page > f_pages Then Return False
 
-            f = Nothing
+            pageEditor = Nothing
 
             f_currentPage = page
 
@@ -708,15 +708,15 @@ Public Class pdfview
 
         Try
             'check pdf file if it is enable with password
-            Dim f As Aspose.Pdf.Kit.PdfPageEditor
+            Dim pageEditor As Aspose.Pdf.Kit.PdfPageEditor
             If password.Length > 0 Then
                 f_pages = GetTotalPages(pdf)
             Else
-                f = New Aspose.Pdf.Kit.PdfPageEditor
-                f.BindPdf(pdf)
+                pageEditor = New Aspose.Pdf.Kit.PdfPageEditor
+                pageEditor.BindPdf(pdf)
                 'get page quantity 
-                f_pages = f.GetPages()
-                f = Nothing
+                f_pages = pageEditor.GetPages()
+                pageEditor = Nothing
 
             End If
 
@@ -1130,11 +1130,11 @@ Public Class pdfview
         'if file is not exist
         If Not File.Exists(pdf) Then Return False
 
-        Dim f As Aspose.Pdf.Kit.PdfPageEditor = New Aspose.Pdf.Kit.PdfPageEditor
+        Dim pageEditor As Aspose.Pdf.Kit.PdfPageEditor = New Aspose.Pdf.Kit.PdfPageEditor
         Try
-            f.BindPdf(pdf)
+            pageEditor.BindPdf(pdf)
             'get page quantity 
-            f.GetPages()
+            pageEditor.GetPages()
             Return False
         Catch ex As Exception
             ' Any bind or page-count failure except a file-in-use message counts as password
@@ -1155,11 +1155,11 @@ Public Class pdfview
         'if file is not exist
         If pdf Is Nothing Then Return False
 
-        Dim f As Aspose.Pdf.Kit.PdfPageEditor = New Aspose.Pdf.Kit.PdfPageEditor
+        Dim pageEditor As Aspose.Pdf.Kit.PdfPageEditor = New Aspose.Pdf.Kit.PdfPageEditor
         Try
-            f.BindPdf(pdf)
+            pageEditor.BindPdf(pdf)
             'get page quantity 
-            f.GetPages()
+            pageEditor.GetPages()
             Return False
         Catch ex As Exception
             If ex.Message.StartsWith("The process cannot access the file") Then
@@ -1199,7 +1199,7 @@ Public Class pdfview
 
         If f_stream Then
             'close stream
-            f_currentPDF.close()
+            f_currentPDF.Close()
             f_currentPDF = Nothing
         End If
     End Sub
@@ -1790,20 +1790,20 @@ Public Class pdfview
             ' Text is written with WinAnsi encoding in the named font. An empty font name
             ' became Helvetica and a size below 1 became 12 above. Empty text has already
             ' returned False.
-            Dim formatedText = New Aspose.Pdf.Kit.FormattedText(text, fontColor, fontName, Aspose.Pdf.Kit.EncodingType.Winansi, False, fontSize)
+            Dim stampText = New Aspose.Pdf.Kit.FormattedText(text, fontColor, fontName, Aspose.Pdf.Kit.EncodingType.Winansi, False, fontSize)
 
-            Dim watermarkedfile As String = f_currentPDF
+            Dim watermarkedFile As String = f_currentPDF
 
             'get pdf info for information extract
             Dim info As Aspose.Pdf.Kit.PdfFileInfo
-            info = New Aspose.Pdf.Kit.PdfFileInfo(watermarkedfile)
+            info = New Aspose.Pdf.Kit.PdfFileInfo(watermarkedFile)
 
             Dim stamp As Aspose.Pdf.Kit.Stamp
             Dim pdfStamp As Aspose.Pdf.Kit.PdfFileStamp
 
             'add to temp PDF
             stamp = New Aspose.Pdf.Kit.Stamp
-            stamp.BindLogo(formatedText)
+            stamp.BindLogo(stampText)
             stamp.Rotation = textRotation
             'set the origin of the stamp
             If originX = 0 AndAlso originY = 0 Then
@@ -1817,7 +1817,7 @@ Public Class pdfview
             End If
 
             'add stamp to PDF file
-            pdfStamp = New Aspose.Pdf.Kit.PdfFileStamp(watermarkedfile, outFile)
+            pdfStamp = New Aspose.Pdf.Kit.PdfFileStamp(watermarkedFile, outFile)
             pdfStamp.AddStamp(stamp)
             pdfStamp.Close()
 
@@ -2586,7 +2586,7 @@ Public Class pdfview
         ' stopping the rest of the tree.
         Dim selectedTVItems As ArrayList = New ArrayList
         Dim tvItem As TreeViewItem
-        Dim t As TreeNode
+        Dim node As TreeNode
         On Error Resume Next
         For Each tvItem In tvList
             'Check whether the item matches the parent id
@@ -2598,15 +2598,15 @@ Public Class pdfview
         'Add the items as the Child Nodes of the Parent Node
         For Each tvItem In selectedTVItems
             If parentNode Is Nothing Then
-                t = tv.Nodes.Add(tvItem.Text)
-                t.Tag = tvItem.Page
+                node = tv.Nodes.Add(tvItem.Text)
+                node.Tag = tvItem.Page
             Else
-                t = parentNode.Nodes.Add(tvItem.Text)
-                t.Tag = tvItem.Page
+                node = parentNode.Nodes.Add(tvItem.Text)
+                node.Tag = tvItem.Page
             End If
 
             'Call recursively to add the child nodes
-            PopulateTreeView(tvItem.Id, t, tvList, tv)
+            PopulateTreeView(tvItem.Id, node, tvList, tv)
         Next
 
     End Sub
