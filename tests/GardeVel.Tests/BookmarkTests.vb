@@ -1,4 +1,4 @@
-' Job 19: export bookmarks to XML and to a TreeView.
+' Export bookmarks to XML and to a TreeView.
 Imports System.Xml.Linq
 
 Public Class BookmarkTests

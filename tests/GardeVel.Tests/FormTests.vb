@@ -1,4 +1,4 @@
-' Jobs 16, 17 and 18: import and export form data, fill and flatten a form.
+' Import and export form data, fill and flatten a form.
 Imports System.Xml.Linq
 
 Public Class FormTests

@@ -1,4 +1,4 @@
-' Job 20: print, here to CUPS's cups-pdf printer, which writes each job as a PDF.
+' Print, here to CUPS's cups-pdf printer, which writes each job as a PDF.
 Imports System.Text.RegularExpressions
 
 Public Class PrintTests

@@ -1,5 +1,5 @@
-' Jobs 9 to 14: save a page as an image, save text, save as TIFF, extract pages, password-protect
-' a copy, save a copy.
+' Save a page as an image, save text, save as TIFF, extract pages, password-protect a copy, save a
+' copy.
 Imports System.Drawing.Imaging
 Imports BitMiracle.LibTiff.Classic
 

@@ -1,4 +1,4 @@
-' Job 15: stamp a copy with a watermark image, a background image or text.
+' Stamp a copy with a watermark image, a background image or text.
 Imports System.Drawing.Imaging
 
 Public Class StampTests

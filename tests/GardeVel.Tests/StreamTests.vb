@@ -1,4 +1,4 @@
-' Jobs 3 and 4: show a PDF from a stream and from a URL.
+' Show a PDF from a stream and from a URL.
 Imports System.Net
 
 Public Class StreamTests

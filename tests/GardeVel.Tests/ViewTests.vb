@@ -1,5 +1,4 @@
-' Jobs 1, 2, 5, 6, 7 and 8: show a PDF file, passwords, turning pages, zoom, moving and turning
-' the picture, metadata.
+' Show a PDF file, passwords, turning pages, zoom, moving and turning the picture, metadata.
 Public Class ViewTests
 
     <Fact>
